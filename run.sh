@@ -3,15 +3,15 @@
 # ./run.sh test  builds, serves the site on a fresh database from Schema.sql and runs the tests
 set -e
 cd "$(dirname "$0")"
+if [ "$1" = test ]; then
+    PORT=${PORT:-8091}
+    rm -f src/App_Data/App.db
+fi
 PORT=${PORT:-8080}
 root=$PWD
 dotnet build src/App.vbproj -nologo -v q
 mkdir -p src/Obsalia
 ln -sf "$root/stubs/Login.aspx" src/Obsalia/Login.aspx
-if [ "$1" = test ]; then
-    PORT=${PORT/#8080/8091}
-    rm -f src/App_Data/App.db
-fi
 [ -f src/App_Data/App.db ] || sqlite3 src/App_Data/App.db < src/App_Data/Schema.sql
 
 run=$(mktemp -d)
@@ -38,6 +38,7 @@ fastcgi=$!
 nginx -p "$run" -c nginx.conf -g 'daemon off; master_process off;' &
 web=$!
 trap 'kill $fastcgi $web; rm -rf "$run"' EXIT
+until curl -sf -o /dev/null "http://127.0.0.1:$PORT/Obsalia/Login.aspx"; do sleep 1; done
 echo "Serving http://127.0.0.1:$PORT/Dashboard.aspx"
 if [ "$1" = test ]; then
     SITE_URL=http://127.0.0.1:$PORT dotnet test tests -nologo
