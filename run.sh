@@ -33,12 +33,12 @@ http {
     }
 }
 CONF
-fastcgi-mono-server4 /socket=tcp:127.0.0.1:$((PORT + 1000)) /applications=/:"$root/src" > "$run/fastcgi.log" 2>&1 &
+fastcgi-mono-server4 /socket=tcp:127.0.0.1:$((PORT + 1000)) /applications=/:"$root/src" &
 fastcgi=$!
 nginx -p "$run" -c nginx.conf -g 'daemon off; master_process off;' &
 web=$!
 trap 'kill $fastcgi $web; rm -rf "$run"' EXIT
-until curl -sf -o /dev/null "http://127.0.0.1:$PORT/Obsalia/Login.aspx"; do sleep 1; done
+for _ in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$PORT/Obsalia/Login.aspx" && break; sleep 1; done
 echo "Serving http://127.0.0.1:$PORT/Dashboard.aspx"
 if [ "$1" = test ]; then
     SITE_URL=http://127.0.0.1:$PORT dotnet test tests -nologo

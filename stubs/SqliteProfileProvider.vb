@@ -22,7 +22,6 @@ Public Class SqliteProfileProvider
             For Each row As DataRow In stored.Rows
                 If CStr(row("Name")) = prop.Name Then value.PropertyValue = Convert.ChangeType(row("Value"), prop.PropertyType)
             Next
-            value.IsDirty = False
             values.Add(value)
         Next
         Return values
