@@ -277,7 +277,6 @@ Partial Public Class User_Dashboard
         If e.Row.RowType = DataControlRowType.DataRow Then
 
 
-            Dim btnAction As String = String.Empty
             Dim btnEdit As ImageButton = CType(e.Row.FindControl("btnEdit"), ImageButton)
             Dim btnDelete As ImageButton = CType(e.Row.FindControl("btnDelete"), ImageButton)
             Dim btnViewReceipt As LinkButton = CType(e.Row.FindControl("btnViewReceipt"), LinkButton)
